@@ -45,6 +45,10 @@ Friend Module m_process
         'STEP 2: MyBase
         F_GetMyFolder(g_MYBasePath, True)
 
+        'STEP 3: Perl
+        F_GetActivePerlPath(g_ActivePerlPath)
+        F_GetJPerlPath(g_PerlPath)
+
         'STEP 4: B2Edit本体
         F_GetB2EditorPath(g_B2Editor, workPath)
 

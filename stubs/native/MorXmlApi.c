@@ -1,0 +1,36 @@
+/* Plain stand-in for MorXmlApi.dll's GetStyFromDocument, a Windows library that can't be had here:
+   it does not read the document's format; it writes the document's bytes as the style file, so
+   that the program's own steps after it run. Returns false where it can't read or write. */
+#include <stdio.h>
+#include <stdlib.h>
+#include <string.h>
+#include "vbstring.h"
+
+static FILE *openFile(const char *path, const char *mode)
+{
+    char *name = strdup(path), *p;
+    FILE *f;
+    for (p = name; *p; p++)
+        if (*p == '\\')
+            *p = '/';
+    f = fopen(name, mode);
+    free(name);
+    return f;
+}
+
+int GetStyFromDocument(const char *docPath, const char *styPath)
+{
+    FILE *in = openFile(docPath, "rb"), *out = in ? openFile(styPath, "wb") : NULL;
+    char buffer[4096];
+    size_t n;
+    int ok = in && out;
+    while (ok && (n = fread(buffer, 1, sizeof buffer, in)) > 0)
+        fwrite(buffer, 1, n, out);
+    if (in)
+        fclose(in);
+    if (out && fclose(out) != 0)
+        ok = 0;
+    keepWhole(docPath);
+    keepWhole(styPath);
+    return ok;
+}

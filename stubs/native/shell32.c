@@ -1,0 +1,34 @@
+/* Stand-in for shell32's FindExecutable, which is Windows': the program that opens a file here is
+   xdg-open, where it is on the PATH. Returns 2 (SE_ERR_FNF) for a missing file, 31
+   (SE_ERR_NOASSOC) without xdg-open, and a value over 32 with its path in result. */
+#include <stdlib.h>
+#include <string.h>
+#include <unistd.h>
+#include "vbstring.h"
+
+int FindExecutable(const char *file, const char *directory, char *result)
+{
+    char *name = strdup(file), *p, *path, *dir, candidate[4096];
+    int found = 0;
+    (void)directory;
+    for (p = name; *p; p++)
+        if (*p == '\\')
+            *p = '/';
+    found = access(name, F_OK) == 0;
+    free(name);
+    keepWhole(file);
+    if (!found)
+        return 2;
+    path = strdup(getenv("PATH") ? getenv("PATH") : "");
+    found = 0;
+    for (dir = strtok(path, ":"); dir && !found; dir = strtok(NULL, ":")) {
+        strcpy(candidate, dir);
+        strcat(candidate, "/xdg-open");
+        found = strlen(dir) < sizeof candidate - 10 && access(candidate, X_OK) == 0;
+    }
+    free(path);
+    if (!found)
+        return 31;
+    strcpy(result, candidate);
+    return 42;
+}

@@ -1,0 +1,23 @@
+/* Shared by the native stand-ins. A Visual Basic Declare passes each String by reference, and Mono
+   copies it back after the call by reading as many bytes of the UTF-8 buffer as the string has
+   UTF-16 characters; where that cuts a character in two, Mono throws. keepWhole makes those bytes
+   whole characters (the cut character and what follows it, up to that length, become blanks), so
+   only the copy that the caller passed changes. */
+#include <string.h>
+
+static void keepWhole(const char *text)
+{
+    unsigned char *s = (unsigned char *)text;
+    size_t length = strlen(text), units = 0, i, whole = 0;
+    for (i = 0; i < length; i++)
+        if ((s[i] & 0xC0) != 0x80)
+            units += s[i] >= 0xF0 ? 2 : 1;
+    for (i = 0; i < units && i < length; i++)
+        if ((s[i] & 0xC0) != 0x80) {
+            size_t size = s[i] >= 0xF0 ? 4 : s[i] >= 0xE0 ? 3 : s[i] >= 0xC0 ? 2 : 1;
+            if (i + size <= units)
+                whole = i + size;
+        }
+    for (i = whole; i < units && i < length; i++)
+        s[i] = ' ';
+}
