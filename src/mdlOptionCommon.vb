@@ -521,6 +521,8 @@ Module mdlOptionCommon
                                ByVal destFileName As String,
                                ByVal overwrite As Boolean) As Boolean
         Try
+            ' Windows refuses to copy a file onto itself; Mono's File.Copy empties it instead.
+            If System.IO.Path.GetFullPath(sourceFileName).Replace("\", "/") = System.IO.Path.GetFullPath(destFileName).Replace("\", "/") Then Return False
             System.IO.File.Copy(sourceFileName, destFileName, overwrite)
             If Not F_ExistFile(destFileName) Then
                 Return False
