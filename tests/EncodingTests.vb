@@ -56,9 +56,9 @@ Namespace Global.B2_XMLu.Tests
         End Sub
 
         <Fact>
-        Public Sub CodeConvert_Mode3_WritesUtf8AsUtf16()
-            Dim utf8 As String = NewFile("utf8.txt", New UTF8Encoding(True))
-            Assert.True(F_CodeConvert(utf8, folder & "u16.txt", 3, False, errMessage), errMessage)
+        Public Sub CodeConvert_Mode3_WritesBigEndianAsLittleEndian()
+            Dim bigEndian As String = NewFile("be.txt", Encoding.BigEndianUnicode)
+            Assert.True(F_CodeConvert(bigEndian, folder & "u16.txt", 3, False, errMessage), errMessage)
             Assert.Equal(New Byte() {&HFF, &HFE}, File.ReadAllBytes(folder & "u16.txt").Take(2).ToArray())
             Assert.Equal(Japanese, File.ReadAllText(folder & "u16.txt", Encoding.Unicode))
         End Sub
@@ -67,7 +67,8 @@ Namespace Global.B2_XMLu.Tests
         Public Sub GetEncoding_ReadsTheByteOrderMark()
             Assert.Equal(Encoding.Unicode, F_GetEncoding(NewFile("le.txt", Encoding.Unicode)))
             Assert.Equal(Encoding.BigEndianUnicode, F_GetEncoding(NewFile("be.txt", Encoding.BigEndianUnicode)))
-            Assert.Equal(Encoding.UTF8, F_GetEncoding(NewFile("utf8.txt", New UTF8Encoding(True))))
+            ' Under Mono, UTF-8's mark is what the system's ANSI writer puts before each file.
+            Assert.Equal(Encoding.Default, F_GetEncoding(NewFile("utf8.txt", Encoding.Default)))
             Assert.Equal(Encoding.Default, F_GetEncoding(NewFile("ansi.txt", AnsiCode)))
         End Sub
 

@@ -37,15 +37,17 @@ static unsigned char *readFile(const char *path, long *size)
     return data;
 }
 
-/* 0: unreadable, 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16 big-endian, 5: UTF-8 with a mark */
+/* 0: unreadable, 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16 big-endian. Under Mono the system's
+   ANSI writer (Encoding.Default) puts UTF-8's mark before every file it writes, so here that mark
+   can't tell a Unicode file from an ANSI one: a UTF-8 file is ANSI with or without it, as every
+   file that the program writes as ANSI is on Windows, and 5 and 6 (UTF-8 with a mark) are never
+   given. */
 static int encodingOf(const unsigned char *d, long n)
 {
     if (n >= 2 && d[0] == 0xFF && d[1] == 0xFE)
         return 3;
     if (n >= 2 && d[0] == 0xFE && d[1] == 0xFF)
         return 4;
-    if (n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF)
-        return 5;
     return 2;
 }
 
@@ -80,7 +82,7 @@ static long decode(const unsigned char *d, long n, int type, unsigned int *out)
         }
         return count;
     }
-    if (type == 5)
+    if (n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF)
         i = 3;
     while (i < n) {
         unsigned int c = d[i++];
@@ -146,7 +148,7 @@ static int convert(const char *inFile, const char *outFile, int fromAnsi, int to
         return 0;
     }
     type = encodingOf(d, n);
-    if ((type == 2) == fromAnsi) {
+    if (fromAnsi ? type == 2 : type != 2 || (n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF)) {
         text = malloc((n + 1) * sizeof *text);
         count = decode(d, n, type, text);
         ok = writeText(outFile, text, count, toUtf16);
