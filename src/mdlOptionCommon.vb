@@ -680,7 +680,8 @@ Module mdlOptionCommon
             End If
 
             Dim lpResult As New StringBuilder(255)
-            If FindExecutable(FileName, Nothing, lpResult) > 32 Then
+            ' Mono throws copying a Declare's Nothing string back; an empty directory is the same here.
+            If FindExecutable(FileName, "", lpResult) > 32 Then
                 ProgName = lpResult.ToString
                 Return True
             Else

@@ -1,0 +1,6 @@
+# Plain stand-in for hashira.pl (running-head pick-up), outside code whose logic can't be had here. Called as
+# hashira.pl input output number-check, it writes its output from its input line by line, unchanged.
+open(IN, '<', $ARGV[0]) or die "$ARGV[0]: $!";
+open(OUT, '>', $ARGV[1]) or die "$ARGV[1]: $!";
+print OUT while <IN>;
+close(OUT);

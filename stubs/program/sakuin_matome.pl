@@ -1,0 +1,6 @@
+# Plain stand-in for sakuin_matome.pl (index gathering), outside code whose logic can't be had here. Called as
+# sakuin_matome.pl input output flag, it writes its output from its input line by line, unchanged.
+open(IN, '<', $ARGV[0]) or die "$ARGV[0]: $!";
+open(OUT, '>', $ARGV[1]) or die "$ARGV[1]: $!";
+print OUT while <IN>;
+close(OUT);
