@@ -8,15 +8,6 @@
 
 static int exclusive;
 
-static char *unixPath(const char *path)
-{
-    char *copy = strdup(path), *p;
-    for (p = copy; *p; p++)
-        if (*p == '\\')
-            *p = '/';
-    return copy;
-}
-
 static unsigned char *readFile(const char *path, long *size)
 {
     char *name = unixPath(path);
@@ -42,6 +33,11 @@ static unsigned char *readFile(const char *path, long *size)
    can't tell a Unicode file from an ANSI one: a UTF-8 file is ANSI with or without it, as every
    file that the program writes as ANSI is on Windows, and 5 and 6 (UTF-8 with a mark) are never
    given. */
+static int marked(const unsigned char *d, long n)
+{
+    return n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF;
+}
+
 static int encodingOf(const unsigned char *d, long n)
 {
     if (n >= 2 && d[0] == 0xFF && d[1] == 0xFE)
@@ -82,7 +78,7 @@ static long decode(const unsigned char *d, long n, int type, unsigned int *out)
         }
         return count;
     }
-    if (n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF)
+    if (marked(d, n))
         i = 3;
     while (i < n) {
         unsigned int c = d[i++];
@@ -148,7 +144,7 @@ static int convert(const char *inFile, const char *outFile, int fromAnsi, int to
         return 0;
     }
     type = encodingOf(d, n);
-    if (fromAnsi ? type == 2 : type != 2 || (n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF)) {
+    if (fromAnsi ? type == 2 : type != 2 || marked(d, n)) {
         text = malloc((n + 1) * sizeof *text);
         count = decode(d, n, type, text);
         ok = writeText(outFile, text, count, toUtf16);

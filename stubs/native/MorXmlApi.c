@@ -8,12 +8,8 @@
 
 static FILE *openFile(const char *path, const char *mode)
 {
-    char *name = strdup(path), *p;
-    FILE *f;
-    for (p = name; *p; p++)
-        if (*p == '\\')
-            *p = '/';
-    f = fopen(name, mode);
+    char *name = unixPath(path);
+    FILE *f = fopen(name, mode);
     free(name);
     return f;
 }

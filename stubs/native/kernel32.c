@@ -1,8 +1,7 @@
 /* Stand-in for kernel32's GetPrivateProfileString and WritePrivateProfileString, which are
    Windows': reads and writes key=value lines under [section] in an ini file. Section and key names
    match without regard to case; every other line of the file stays as it is, with the file's
-   line ends. Paths may come with
-   Windows backslashes. */
+   line ends. Paths may come with Windows backslashes. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -14,13 +13,9 @@
 
 static char *readFile(const char *path)
 {
-    char *name = strdup(path), *p, *data = NULL;
+    char *name = unixPath(path), *data = NULL;
     long n;
-    FILE *f;
-    for (p = name; *p; p++)
-        if (*p == '\\')
-            *p = '/';
-    f = fopen(name, "rb");
+    FILE *f = fopen(name, "rb");
     free(name);
     if (!f)
         return NULL;
@@ -133,15 +128,12 @@ unsigned int GetPrivateProfileString(const char *section, const char *key, const
 int WritePrivateProfileString(const char *section, const char *key, const char *value,
                               const char *fileName)
 {
-    char *text = readFile(fileName), *name = strdup(fileName), *p;
+    char *text = readFile(fileName), *name = unixPath(fileName);
     char **lines = calloc(MAX_LINES, sizeof *lines);
     const char *newline = !text || strstr(text, "\r\n") ? "\r\n" : "\n";
     int count = text ? splitLines(text, lines) : 0, end, i, at;
     FILE *f;
     at = findKey(lines, count, section, key, &end);
-    for (p = name; *p; p++)
-        if (*p == '\\')
-            *p = '/';
     f = fopen(name, "wb");
     free(name);
     if (f) {

@@ -8,13 +8,9 @@
 
 int FindExecutable(const char *file, const char *directory, char *result)
 {
-    char *name = strdup(file), *p, *path, *dir, candidate[4096];
-    int found = 0;
+    char *name = unixPath(file), *path, *dir, candidate[4096];
+    int found = access(name, F_OK) == 0;
     (void)directory;
-    for (p = name; *p; p++)
-        if (*p == '\\')
-            *p = '/';
-    found = access(name, F_OK) == 0;
     free(name);
     keepWhole(file);
     if (!found)
@@ -22,9 +18,11 @@ int FindExecutable(const char *file, const char *directory, char *result)
     path = strdup(getenv("PATH") ? getenv("PATH") : "");
     found = 0;
     for (dir = strtok(path, ":"); dir && !found; dir = strtok(NULL, ":")) {
+        if (strlen(dir) >= sizeof candidate - 10)
+            continue;
         strcpy(candidate, dir);
         strcat(candidate, "/xdg-open");
-        found = strlen(dir) < sizeof candidate - 10 && access(candidate, X_OK) == 0;
+        found = access(candidate, X_OK) == 0;
     }
     free(path);
     if (!found)

@@ -1,9 +1,22 @@
-/* Shared by the native stand-ins. A Visual Basic Declare passes each String by reference, and Mono
-   copies it back after the call by reading as many bytes of the UTF-8 buffer as the string has
-   UTF-16 characters; where that cuts a character in two, Mono throws. keepWhole makes those bytes
-   whole characters (the cut character and what follows it, up to that length, become blanks), so
-   only the copy that the caller passed changes. */
+/* Shared by the native stand-ins, for the strings that come from Visual Basic. unixPath gives a
+   copy of a path (to be freed) with Windows backslashes turned into slashes.
+
+   A Visual Basic Declare passes each String by reference, and Mono copies it back after the call
+   by reading as many bytes of the UTF-8 buffer as the string has UTF-16 characters; where that
+   cuts a character in two, Mono throws. keepWhole makes those bytes whole characters (the cut
+   character and what follows it, up to that length, become blanks), so only the copy that the
+   caller passed changes. */
+#include <stdlib.h>
 #include <string.h>
+
+static char *unixPath(const char *path)
+{
+    char *copy = strdup(path), *p;
+    for (p = copy; *p; p++)
+        if (*p == '\\')
+            *p = '/';
+    return copy;
+}
 
 static void keepWhole(const char *text)
 {
