@@ -937,7 +937,7 @@ Module mdlOptionCommon
                         f = f & "\"
                     End If
                     '再帰的に呼び出す
-                    F_GetSubfolders(f, subFolders)
+                    F_GetSubfolders(f, subFolders, EnMode)
                 End If
 
             Next
@@ -2827,9 +2827,9 @@ EndExit:
                         '                [a-zA-Z] を都合によりUTF-16を組み込む
                         .Pattern = "encoding="".*?"""
                         If SetFLG = 2 Then
-                            strbuf = .Replace(LCase(strbuf), "encoding=""Shift_JIS""").ToString
+                            strbuf = .Replace(strbuf, "encoding=""Shift_JIS""").ToString
                         ElseIf SetFLG = 3 Then
-                            strbuf = .Replace(LCase(strbuf), "encoding=""UTF-16""").ToString
+                            strbuf = .Replace(strbuf, "encoding=""UTF-16""").ToString
                         End If
                         DataArray(j) = strbuf
                     End If

@@ -32,6 +32,9 @@ Namespace Global.B2_XMLu.Tests
             Dim subFolders As New ArrayList
             Assert.True(F_GetSubfolders(root, subFolders))
             Assert.Equal({"/sub/", "/sub/deep/"}, Names(root, subFolders))
+            subFolders.Clear()
+            Assert.True(F_GetSubfolders(root, subFolders, False))
+            Assert.Equal({"/sub", "/sub/deep"}, Names(root, subFolders))
             Dim files As New ArrayList
             F_GetFiles(root, "*.doc", files)
             Assert.Equal({"/c.doc"}, Names(root, files))

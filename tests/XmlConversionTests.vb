@@ -41,12 +41,13 @@ Namespace Global.B2_XMLu.Tests
             Assert.True(F_B2xmlB2XJoin(folder & "table.b2x", pmb, p2s))
             File.WriteAllText(folder & "filter.pl", "open(IN, $ARGV[0]); open(OUT, '>'.$ARGV[1]); while (<IN>) { s/東京/Tokyo/g; print OUT $_; }")
 
-            Assert.True(Convert(1, xml, folder & "table.b2x", 3, folder & "filter.pl"), Log())
+            Dim oneLine As String = NewFile("one.xml", "<?xml version=""1.0"" encoding=""UTF-8""?><Doc><Title>東京 Story</Title></Doc>")
+            Assert.True(Convert(1, oneLine, folder & "table.b2x", 3, folder & "filter.pl"), Log())
             Assert.Contains("フィルタ：○正常終了", Log())
             Dim encodeNo As Integer
             Assert.True(F_GetFileEncodeNo(folder & "out.txt", encodeNo, ""))
             Assert.Equal(3, encodeNo)
-            Assert.Contains("<title>Tokyoの本", File.ReadAllText(folder & "out.txt"))
+            Assert.Contains("<Title>Tokyo Story</Title>", File.ReadAllText(folder & "out.txt"))
         End Sub
 
         <Fact>
