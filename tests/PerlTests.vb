@@ -7,12 +7,14 @@ Namespace Global.B2_XMLu.Tests
         <Fact>
         Public Sub SetFilePath_FindsBothPerls_AndEachRunsAScript()
             SetFilePath()
+            Dim perl588 As String = ""
+            Assert.True(F_GetActivePerl588Path(perl588))
             Dim folder As String = TestSetup.NewFolder()
             Dim script As String = folder & "write.pl"
             System.IO.File.WriteAllText(script, "open(OUT, '>', $ARGV[0]) or die; print OUT 'ok'; close(OUT);")
             Dim errMessage As String = ""
 
-            For Each perl As String In {g_ActivePerlPath, g_PerlPath}
+            For Each perl As String In {g_ActivePerlPath, g_PerlPath, perl588}
                 Assert.True(F_ExistFile(perl), perl)
                 Dim output As String = folder & System.IO.Path.GetFileName(perl) & ".txt"
                 Assert.True(F_ExecutePerl(perl, script, """" & output.Replace("/", "\") & """", errMessage))

@@ -40,6 +40,8 @@ Namespace Global.B2_XMLu.Tests
         Public Sub Runner_WithoutOutput_Fails()
             Assert.False(F_PickUp3SakuinPerl(g_PerlPath, folder & "missing.txt", folder & "out.txt", errMessage))
             Assert.Equal("出力ファイルは作成されませんでした。", errMessage)
+            Assert.False(File.Exists(folder & "missing.txt"))
+            Assert.False(File.Exists(folder & "out.txt"))
         End Sub
 
         <Fact>

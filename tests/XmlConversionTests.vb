@@ -9,9 +9,9 @@ Namespace Global.B2_XMLu.Tests
         Private Shared ReadOnly Toolkit As String = TestSetup.Folder & "B2xml"
         Private ReadOnly folder As String = TestSetup.NewFolder()
         Private ReadOnly temp As String = TestSetup.NewFolder()
-        Private ReadOnly pmb As String = NewFile("table.pmb", "# elements", "title" & vbTab & "p" & vbTab & "y", "p" & vbTab & "p" & vbTab & "y", "b" & vbTab & "c" & vbTab & "n", "doc PUBLIC \""-//T//DTD doc//JA\"" \""doc.dtd\""")
+        Private ReadOnly pmb As String = NewFile("table.pmb", "# elements", "title" & vbTab & "p" & vbTab & "y", "p" & vbTab & "p" & vbTab & "y", "sub-title" & vbTab & "p" & vbTab & "y", "b" & vbTab & "c" & vbTab & "n", "doc PUBLIC \""-//T//DTD doc//JA\"" \""doc.dtd\""")
         Private ReadOnly p2s As String = NewFile("table.p2s", "<para-rule>", "title")
-        Private ReadOnly xml As String = NewFile("in.xml", "<?xml version=""1.0"" encoding=""UTF-8""?>", "<doc>", "  <title>東京の本</title>", "  <p>本文は<b>ここ</b>です。</p>", "</doc>")
+        Private ReadOnly xml As String = NewFile("in.xml", "<?xml version=""1.0"" encoding=""UTF-8""?>", "<doc lang=""ja"">", "  <title>東京の本</title>", "  <sub-title>副題</sub-title>", "  <p>本文は<b>ここ</b>", "です。</p>", "</doc>")
 
         Private Function NewFile(ByVal name As String, ByVal ParamArray lines As String()) As String
             File.WriteAllText(folder & name, String.Join(vbCrLf, lines) & vbCrLf)
@@ -27,13 +27,16 @@ Namespace Global.B2_XMLu.Tests
         End Function
 
         <Fact>
-        Public Sub XmlToText_WithAPmbTable()
+        Public Sub XmlToTextAndBack_WithAPmbTable()
             Assert.True(Convert(1, xml, pmb), Log())
             Assert.Contains("基本変換：○正常終了", Log())
             Assert.Contains("追加変換：○正常終了", Log())
-            Dim output As String = File.ReadAllText(folder & "out.txt")
-            Assert.Contains("<title>東京の本" & vbCrLf, output)
-            Assert.Contains("<p>本文は<b>ここ</b>です。" & vbCrLf, output)
+            Assert.Equal({"<doc lang=""ja"">", "<title>東京の本", "<sub-title>副題", "<p>本文は<b>ここ</b>です。", "</doc>"}, File.ReadAllLines(folder & "out.txt"))
+
+            File.Copy(folder & "out.txt", folder & "in.txt")
+            Assert.True(Convert(2, folder & "in.txt", pmb), Log())
+            Assert.Contains("逆変換　：○正常終了", Log())
+            Assert.Equal({"<?xml version=""1.0"" encoding=""Shift_JIS""?>", "<doc lang=""ja"">", "<title>東京の本</title>", "<sub-title>副題</sub-title>", "<p>本文は<b>ここ</b>です。</p>", "</doc>"}, File.ReadAllLines(folder & "out.txt"))
         End Sub
 
         <Fact>
@@ -48,14 +51,6 @@ Namespace Global.B2_XMLu.Tests
             Assert.True(F_GetFileEncodeNo(folder & "out.txt", encodeNo, ""))
             Assert.Equal(3, encodeNo)
             Assert.Contains("<Title>Tokyo Story</Title>", File.ReadAllText(folder & "out.txt"))
-        End Sub
-
-        <Fact>
-        Public Sub TextBackToXml()
-            File.WriteAllLines(folder & "in.txt", {"<doc>", "<title>東京の本", "<p>本文は<b>ここ</b>です。", "</doc>"})
-            Assert.True(Convert(2, folder & "in.txt", pmb), Log())
-            Assert.Contains("逆変換　：○正常終了", Log())
-            Assert.Equal({"<?xml version=""1.0"" encoding=""Shift_JIS""?>", "<doc>", "<title>東京の本</title>", "<p>本文は<b>ここ</b>です。</p>", "</doc>"}, File.ReadAllLines(folder & "out.txt"))
         End Sub
 
         <Fact>

@@ -1,6 +1,7 @@
 # Plain stand-in for the XML toolkit's converter, which can't be had here. Called by the batch files
 # in the temp folder as: MCB2-conv.pl project mode project input output, with mode
-#   P1I  XML -> .ot1: the root's tags and each element below it on a line of its own
+#   P1I  XML -> .ot1: the root's start tag as written, each element below it on a line of its own
+#        (its lines joined into one), and the root's end tag
 #   P2I  .ot1 -> tagged text: a paragraph element (type 'para' in the project's .pm) loses its end tag
 #   P2E  tagged text -> .ot2: a paragraph element gets its end tag back
 #   P1E  .ot2 -> XML: the lines under an XML declaration
@@ -8,6 +9,9 @@
 use strict;
 
 my ($project, $mode, undef, $input, $output) = @ARGV;
+# An element's name as XML allows it; the files are read as bytes, so a byte over 0x7F is a part of
+# a name's character.
+my $name = qr/[A-Za-z_:\x80-\xFF][-.0-9A-Za-z_:\x80-\xFF]*+/;
 
 sub fail {
     open(my $err, '>>', 'b2xml_err.txt');
@@ -28,18 +32,21 @@ $text =~ s/^\xEF\xBB\xBF//;
 my @lines;
 if ($mode eq 'P1I') {
     $text =~ s/<\?.*?\?>|<!--.*?-->|<!DOCTYPE[^>]*>//gs;
-    $text =~ /^\s*<(\w+)[^>]*>(.*)<\/\1>\s*$/s or fail("$input is not an XML document.");
-    my ($root, $body) = ($1, $2);
-    push @lines, "<$root>";
-    push @lines, $1 while $body =~ /\G\s*(<(\w+)[^>]*>.*?<\/\2>|<\w+[^>]*\/>)/gcs;
+    $text =~ /^\s*(<($name)[^>]*>)(.*)<\/\2>\s*$/s or fail("$input is not an XML document.");
+    my ($root, $body) = ($2, $3);
+    push @lines, $1;
+    while ($body =~ /\G\s*(<($name)[^>]*>.*?<\/\2>|<$name[^>]*\/>)/gcs) {
+        (my $element = $1) =~ s/\r?\n//g;
+        push @lines, $element;
+    }
     $body =~ /\G\s*$/gc or fail("$input: text outside the elements of <$root>.");
     push @lines, "</$root>";
 } elsif ($mode eq 'P2I' || $mode eq 'P2E') {
     for (split(/\r?\n/, $text)) {
-        my $element = /^<(\w+)/ ? $1 : '';
+        my $element = /^<($name)/ ? $1 : '';
         if ($para{$element}) {
-            s/<\/$element>$// if $mode eq 'P2I';
-            $_ .= "</$element>" if $mode eq 'P2E' && !/<\/$element>$/;
+            s/<\/\Q$element\E>$// if $mode eq 'P2I';
+            $_ .= "</$element>" if $mode eq 'P2E' && !/<\/\Q$element\E>$/;
         }
         push @lines, $_;
     }

@@ -1,7 +1,8 @@
 /* Stand-in for kernel32's GetPrivateProfileString and WritePrivateProfileString, which are
    Windows': reads and writes key=value lines under [section] in an ini file. Section and key names
-   match without regard to case; every other line of the file stays as it is, with the file's
-   line ends. Paths may come with Windows backslashes. */
+   match without regard to case, and a section's name ends at the last "]" of its line; every other
+   line of the file stays as it is, with the file's line ends. Paths may come with Windows
+   backslashes. GetShortPathName answers as on a file system without short names. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -59,7 +60,7 @@ static int sameName(const char *start, const char *end, const char *name)
 
 static int isSection(const char *line, const char *section)
 {
-    const char *close = strchr(line, ']');
+    const char *close = strrchr(line, ']');
     while (isspace((unsigned char)*line))
         line++;
     return *line == '[' && close && (!section || sameName(line + 1, close, section));
@@ -155,4 +156,11 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
     keepWhole(value);
     keepWhole(fileName);
     return f && fclose(f) == 0;
+}
+
+/* This file system keeps no short (8.3) names: no name is given, and 0 is returned. */
+unsigned int GetShortPathName(const char *path, char *shortPath, unsigned int size)
+{
+    keepWhole(path);
+    return 0;
 }
