@@ -5,7 +5,7 @@ Namespace Global.B2_XMLu.Tests
     Public Class PerlTests
 
         <Fact>
-        Public Sub SetFilePath_FindsBothPerls_AndEachRunsAScript()
+        Public Sub ThePerlsAreFound_AndEachRunsAScript()
             SetFilePath()
             Dim perl588 As String = ""
             Assert.True(F_GetActivePerl588Path(perl588))
