@@ -569,7 +569,8 @@ Module mdlOptionCommon
             End If
 
             Dim aryShortPath As StringBuilder = New StringBuilder(80)
-            Dim existFlag As Integer = GetShortPathName(strLongPath, aryShortPath, aryShortPath.Capacity)
+            ' Mono cuts a Declare's string when it copies it back; the parentheses hand it a copy.
+            Dim existFlag As Integer = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
             If exitF = False Then F_DeleteFile(strLongPath)
 
             If existFlag = 0 Then
@@ -2074,7 +2075,8 @@ EndExit:
     Public Function F_GetStyleFile(ByVal DocFileName As String,
                                    ByVal StyleFileName As String) As Boolean
 
-        If GetStyFromDocument(DocFileName, StyleFileName) = False Then
+        ' Mono cuts a Declare's string when it copies it back; the parentheses hand it a copy.
+        If GetStyFromDocument(DocFileName, (StyleFileName)) = False Then
             Return False
         End If
 

@@ -7,7 +7,7 @@ Namespace Global.B2_XMLu.Tests
     Public Class RunnerTests
 
         Private ReadOnly folder As String = TestSetup.NewFolder()
-        Private ReadOnly input As String = NewFile("in.txt")
+        Private ReadOnly input As String = NewFile("原稿 一.txt")
         Private errMessage As String = ""
 
         Private Function NewFile(ByVal name As String) As String
@@ -34,14 +34,15 @@ Namespace Global.B2_XMLu.Tests
                 Assert.True(run(), errMessage)
                 Assert.Equal(File.ReadAllText(input), File.ReadAllText(output))
             Next
+            Assert.True(F_GetStyleFile(NewFile("見本 文書.mcd"), folder & "様式 一.sty"))
         End Sub
 
         <Fact>
         Public Sub Runner_WithoutOutput_Fails()
-            Assert.False(F_PickUp3SakuinPerl(g_PerlPath, folder & "missing.txt", folder & "out.txt", errMessage))
+            Assert.False(F_PickUp3SakuinPerl(g_PerlPath, folder & "無い 原稿.txt", folder & "索引 出力.txt", errMessage))
             Assert.Equal("出力ファイルは作成されませんでした。", errMessage)
-            Assert.False(File.Exists(folder & "missing.txt"))
-            Assert.False(File.Exists(folder & "out.txt"))
+            Assert.False(File.Exists(folder & "無い 原稿.txt"))
+            Assert.False(File.Exists(folder & "索引 出力.txt"))
         End Sub
 
         <Fact>
