@@ -8,26 +8,6 @@
 
 static int exclusive;
 
-static unsigned char *readFile(const char *path, long *size)
-{
-    char *name = unixPath(path);
-    FILE *f = fopen(name, "rb");
-    unsigned char *data = NULL;
-    free(name);
-    if (!f)
-        return NULL;
-    fseek(f, 0, SEEK_END);
-    *size = ftell(f);
-    rewind(f);
-    data = malloc(*size + 1);
-    if (fread(data, 1, *size, f) != (size_t)*size) {
-        free(data);
-        data = NULL;
-    }
-    fclose(f);
-    return data;
-}
-
 /* 0: unreadable, 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16 big-endian. Under Mono the system's
    ANSI writer (Encoding.Default) puts UTF-8's mark before every file it writes, so here that mark
    can't tell a Unicode file from an ANSI one: a UTF-8 file is ANSI with or without it, as every
@@ -50,7 +30,7 @@ static int encodingOf(const unsigned char *d, long n)
 int GetEncodingType2(const char *fileName)
 {
     long n;
-    unsigned char *d = readFile(fileName, &n);
+    unsigned char *d = (unsigned char *)readFile(fileName, &n);
     int type = d ? encodingOf(d, n) : 0;
     free(d);
     keepWhole(fileName);
@@ -93,10 +73,8 @@ static long decode(const unsigned char *d, long n, int type, unsigned int *out)
 
 static int writeText(const char *path, const unsigned int *text, long count, int utf16)
 {
-    char *name = unixPath(path);
-    FILE *f = fopen(name, "wb");
+    FILE *f = openFile(path, "wb");
     long i;
-    free(name);
     if (!f)
         return 0;
     if (utf16)
@@ -136,7 +114,7 @@ static int convert(const char *inFile, const char *outFile, int fromAnsi, int to
 {
     long n, count;
     int ok = 0, type;
-    unsigned char *d = readFile(inFile, &n);
+    unsigned char *d = (unsigned char *)readFile(inFile, &n);
     unsigned int *text;
     if (!d) {
         keepWhole(inFile);

@@ -6,14 +6,6 @@
 #include <string.h>
 #include "vbstring.h"
 
-static FILE *openFile(const char *path, const char *mode)
-{
-    char *name = unixPath(path);
-    FILE *f = fopen(name, mode);
-    free(name);
-    return f;
-}
-
 int GetStyFromDocument(const char *docPath, const char *styPath)
 {
     FILE *in = openFile(docPath, "rb"), *out = in ? openFile(styPath, "wb") : NULL;

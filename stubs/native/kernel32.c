@@ -12,24 +12,6 @@
 
 #define MAX_LINES 100000
 
-static char *readFile(const char *path)
-{
-    char *name = unixPath(path), *data = NULL;
-    long n;
-    FILE *f = fopen(name, "rb");
-    free(name);
-    if (!f)
-        return NULL;
-    fseek(f, 0, SEEK_END);
-    n = ftell(f);
-    rewind(f);
-    data = calloc(n + 1, 1);
-    if (fread(data, 1, n, f) != (size_t)n)
-        data[0] = 0;
-    fclose(f);
-    return data;
-}
-
 /* Splits the text into lines, each without its line end. */
 static int splitLines(char *text, char **lines)
 {
@@ -95,7 +77,8 @@ static int findKey(char **lines, int count, const char *section, const char *key
 unsigned int GetPrivateProfileString(const char *section, const char *key, const char *def,
                                      char *buffer, unsigned int size, const char *fileName)
 {
-    char *text = readFile(fileName);
+    long length;
+    char *text = readFile(fileName, &length);
     char **lines = calloc(MAX_LINES, sizeof *lines);
     const char *value = def ? def : "";
     unsigned int n;
@@ -129,14 +112,14 @@ unsigned int GetPrivateProfileString(const char *section, const char *key, const
 int WritePrivateProfileString(const char *section, const char *key, const char *value,
                               const char *fileName)
 {
-    char *text = readFile(fileName), *name = unixPath(fileName);
+    long length;
+    char *text = readFile(fileName, &length);
     char **lines = calloc(MAX_LINES, sizeof *lines);
     const char *newline = !text || strstr(text, "\r\n") ? "\r\n" : "\n";
     int count = text ? splitLines(text, lines) : 0, end, i, at;
     FILE *f;
     at = findKey(lines, count, section, key, &end);
-    f = fopen(name, "wb");
-    free(name);
+    f = openFile(fileName, "wb");
     if (f) {
         for (i = 0; i < count; i++) {
             if (i == at)
