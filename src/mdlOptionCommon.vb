@@ -92,12 +92,14 @@ Module mdlOptionCommon
 
     'レジストリから数値を取得する関数
     Public Function GetRegTableValue(ByVal rKeyName As String, ByVal rGetValueName As String, ByRef getValue As String, ByVal DefValue As String) As Boolean
+        Dim regkey As Microsoft.Win32.RegistryKey = Nothing
         Try
-            Dim regkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(rKeyName)
+            regkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(rKeyName)
             getValue = regkey.GetValue(rGetValueName).ToString
             regkey.Close()
             Return True
         Catch ex As NullReferenceException
+            If regkey IsNot Nothing Then regkey.Close()
             getValue = DefValue
             Return False
         End Try
@@ -182,7 +184,7 @@ Module mdlOptionCommon
             Case 0
                 ErrMessage = "ファイル検索やファイルアクセスに失敗しました。"
                 Return False
-            Case 2
+            Case 1, 2
                 If ConvMode = 1 Then
 
                     Try
@@ -266,6 +268,7 @@ Module mdlOptionCommon
 
                 End If
             Case Else
+                ErrMessage = "ファイルのエンコード取得エラー。"
 
         End Select
 
@@ -571,6 +574,11 @@ Module mdlOptionCommon
             Dim aryShortPath As StringBuilder = New StringBuilder(80)
             ' Mono cuts a Declare's string when it copies it back; the parentheses hand it a copy.
             Dim existFlag As Integer = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
+            If existFlag > aryShortPath.Capacity Then
+                ' Too small a buffer gives back the length it needs: ask again with that length.
+                aryShortPath.Capacity = existFlag
+                existFlag = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
+            End If
             If exitF = False Then F_DeleteFile(strLongPath)
 
             If existFlag = 0 Then
@@ -1093,7 +1101,9 @@ Module mdlOptionCommon
 
         '変換テーブルのコードをANSIに変更
         Dim TempFile As String = TableFile
-        F_CodeConvert(TableFile, CheckOutFile, 2, True, ErrMessage)
+        If F_CodeConvert(TableFile, CheckOutFile, 2, True, ErrMessage) = False Then
+            Return -1
+        End If
         TableFile = F_GetFileName(TableFile)
 
         Try
@@ -1122,12 +1132,12 @@ Module mdlOptionCommon
                     j = r.ReadLine
                 End While
             Catch Ex As Exception
-
+                ErrCnt = -1
             Finally
                 r.Close()
             End Try
         Catch Ex As Exception
-
+            ErrCnt = -1
         End Try
 
         Return ErrCnt
@@ -1726,6 +1736,7 @@ EndExit:
         Dim NowLineData As String
 
         F_DeleteFile(PerlFile)
+        Dim objWrite As System.IO.StreamWriter = Nothing
 
         Try
 
@@ -1738,7 +1749,7 @@ EndExit:
             RegOpt = "([^\\]*)\\[uU]([0-9a-fA-F])"
             RegOpt2 = "([^\\]*)\\_([a-zA-Z])"
 
-            Dim objWrite As New System.IO.StreamWriter(PerlFile, False, System.Text.Encoding.Default)
+            objWrite = New System.IO.StreamWriter(PerlFile, False, System.Text.Encoding.Default)
 
             '行の先頭に「#」はコメントなので無視する
             '"\"はperlモードで不都合  エスケープする必要あり
@@ -1794,6 +1805,7 @@ EndExit:
             Return True
 
         Catch ex As Exception
+            If objWrite IsNot Nothing Then objWrite.Close()
             Return False
         End Try
     End Function
@@ -2117,7 +2129,7 @@ EndExit:
             F_GetMyFolder(myFolder)
 
             Dim obj As Object = CreateObject("WScript.Shell")
-            B2Version = obj.Run(myFolder & "B2autoExecVersion.exe -G", 1, True).ToString
+            B2Version = obj.Run("""" & myFolder & "B2autoExecVersion.exe"" -G", 1, True).ToString
 
             Version = CDbl(B2Version)
 
@@ -2278,7 +2290,7 @@ EndExit:
         FileArray(23) = "XMLSP\XMLdefs.pm"
         FileArray(24) = "CodeConvert.dll"
 
-        For i = 0 To UBound(FileArray) - 1
+        For i = 0 To UBound(FileArray)
             If F_ExistFile(B2xmlPath & FileArray(i)) = False Then
                 LogMessage = LogMessage & "▲エラー" & vbTab _
                         & "実行に必要なファイル「" & B2xmlPath & FileArray(i) & "」が存在しません。"
@@ -2742,10 +2754,11 @@ EndExit:
 
         F_DeleteFile(PMFileName)
         F_MakeFile(PMFileName)
+        Dim objStream As System.IO.StreamReader = Nothing
 
         Try
 
-            Dim objStream As New System.IO.StreamReader(BaseFile, System.Text.Encoding.Default)
+            objStream = New System.IO.StreamReader(BaseFile, System.Text.Encoding.Default)
 
 
             '読込んだ行を分割入力
@@ -2799,6 +2812,7 @@ EndExit:
             Return True
 
         Catch ex As Exception
+            If objStream IsNot Nothing Then objStream.Close()
             Return False
         End Try
     End Function

@@ -28,6 +28,11 @@ Namespace Global.B2_XMLu.Tests
 
             Assert.True(F_CodeConvert(folder & "uni.txt", folder & "back.txt", 2, False, errMessage), errMessage)
             Assert.Equal(File.ReadAllBytes(ansi), File.ReadAllBytes(folder & "back.txt"))
+
+            ' A file of 7-bit bytes alone is told apart as ASCII, and converts as ANSI does.
+            File.WriteAllText(folder & "ascii.txt", "plain text", AnsiCode)
+            Assert.True(F_CodeConvert(folder & "ascii.txt", folder & "ascii16.txt", 1, False, errMessage), errMessage)
+            Assert.Equal("plain text", File.ReadAllText(folder & "ascii16.txt", Encoding.Unicode))
         End Sub
 
         <Fact>

@@ -8,11 +8,11 @@
 
 static int exclusive;
 
-/* 0: unreadable, 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16 big-endian. Under Mono the system's
-   ANSI writer (Encoding.Default) puts UTF-8's mark before every file it writes, so here that mark
-   can't tell a Unicode file from an ANSI one: a UTF-8 file is ANSI with or without it, as every
-   file that the program writes as ANSI is on Windows, and 5 and 6 (UTF-8 with a mark) are never
-   given. */
+/* 0: unreadable, 1: ASCII (7-bit bytes only), 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16
+   big-endian. Under Mono the system's ANSI writer (Encoding.Default) puts UTF-8's mark before
+   every file it writes, so here that mark can't tell a Unicode file from an ANSI one: a UTF-8 file
+   is ANSI with or without it, as every file that the program writes as ANSI is on Windows, and 5
+   and 6 (UTF-8 with a mark) are never given. */
 static int marked(const unsigned char *d, long n)
 {
     return n >= 3 && d[0] == 0xEF && d[1] == 0xBB && d[2] == 0xBF;
@@ -24,7 +24,9 @@ static int encodingOf(const unsigned char *d, long n)
         return 3;
     if (n >= 2 && d[0] == 0xFE && d[1] == 0xFF)
         return 4;
-    return 2;
+    while (n > 0 && d[n - 1] < 0x80)
+        n--;
+    return n ? 2 : 1;
 }
 
 int GetEncodingType2(const char *fileName)
@@ -122,7 +124,7 @@ static int convert(const char *inFile, const char *outFile, int fromAnsi, int to
         return 0;
     }
     type = encodingOf(d, n);
-    if (fromAnsi ? type == 2 : type != 2 || marked(d, n)) {
+    if (fromAnsi ? type <= 2 : type > 2 || marked(d, n)) {
         text = malloc((n + 1) * sizeof *text);
         count = decode(d, n, type, text);
         ok = writeText(outFile, text, count, toUtf16);
