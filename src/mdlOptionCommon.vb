@@ -81,8 +81,7 @@ Module mdlOptionCommon
                                         ByVal KeyName As String,
                                         ByVal setValue As String) As Boolean
         Try
-            Dim vRtn As UInteger
-            vRtn = IniApi.WritePrivateProfileString(SectionName, KeyName, setValue, IniFileName)
+            IniApi.WritePrivateProfileString(SectionName, KeyName, setValue, IniFileName)
             Return True
         Catch ex As Exception
             Return False
@@ -1100,7 +1099,6 @@ Module mdlOptionCommon
         End If
 
         '変換テーブルのコードをANSIに変更
-        Dim TempFile As String = TableFile
         If F_CodeConvert(TableFile, CheckOutFile, 2, True, ErrMessage) = False Then
             Return -1
         End If
@@ -3154,7 +3152,6 @@ EndExit:
         Dim DataArray1(11) As String
         Dim Data() As String
 
-        Dim objReadT As System.IO.StreamReader
         Dim cntLine As String
 
         zObj = CreateObject("VBScript.RegExp")
