@@ -1205,7 +1205,7 @@ Module mdlOptionCommon
         Dim NewTable As Boolean
         With frmProgBar
             .ProgBar.Maximum = totalLines
-            .ProgBar.Step() = 1
+            .ProgBar.Step = 1
             .ProgBar.Value = 0
             System.Windows.Forms.Application.DoEvents() 'プログレスバーを今すぐ表示
 
