@@ -268,7 +268,7 @@ Module mdlOptionCommon
                 End If
             Case Else
                 ErrMessage = "ファイルのエンコード取得エラー。"
-
+                Return False
         End Select
 
     End Function
