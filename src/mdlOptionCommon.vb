@@ -564,23 +564,23 @@ Module mdlOptionCommon
     Public Function F_GetDosShortPathName(ByVal strLongPath As String) As String
         Try
             '最初にファイルの存在をチェック
-            Dim exitF As Boolean = True
+            Dim fileExisted As Boolean = True
             If F_ExistFile(strLongPath) = False Then
-                exitF = False
+                fileExisted = False
                 System.IO.File.Create(strLongPath).Close()
             End If
 
             Dim aryShortPath As StringBuilder = New StringBuilder(80)
             ' Mono cuts a Declare's string when it copies it back; the parentheses hand it a copy.
-            Dim existFlag As Integer = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
-            If existFlag > aryShortPath.Capacity Then
+            Dim shortPathLength As Integer = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
+            If shortPathLength > aryShortPath.Capacity Then
                 ' Too small a buffer gives back the length it needs: ask again with that length.
-                aryShortPath.Capacity = existFlag
-                existFlag = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
+                aryShortPath.Capacity = shortPathLength
+                shortPathLength = GetShortPathName((strLongPath), aryShortPath, aryShortPath.Capacity)
             End If
-            If exitF = False Then F_DeleteFile(strLongPath)
+            If fileExisted = False Then F_DeleteFile(strLongPath)
 
-            If existFlag = 0 Then
+            If shortPathLength = 0 Then
                 ' ファイル、ディレクトリがあるパスを指定していない場合は元のパスを返す
                 Return strLongPath
             Else
