@@ -1106,28 +1106,28 @@ Module mdlOptionCommon
 
         Try
             Dim r As New System.IO.StreamReader(CheckOutFile, System.Text.Encoding.Default)
-            Dim j As String = r.ReadLine
+            Dim readLine As String = r.ReadLine
 
             Try
-                While Not j Is Nothing
+                While Not readLine Is Nothing
                     i += 1
                     Dim sCount As String = i.ToString
                     '空行を除く
 
-                    If Not j = "" And
-                        Not Left(j, 1) = "#" Then
+                    If Not readLine = "" And
+                        Not Left(readLine, 1) = "#" Then
                         '１行ずつテンポラリファイルに作成
-                        F_WriteFile(TempTableFile, j, True)
+                        F_WriteFile(TempTableFile, readLine, True)
                         F_GetTempFile(TempDefaultFolder & "TempCheckOutFile.text", CheckOutFile2)
                         '一発置換実行
                         If F_WordRepExecutePerl(CheckInFile, CheckOutFile2, TempTableFile, False, ErrMessage) = False Then
-                            F_WriteIniFileValue(KekkaFile, TableFile, sCount, j)
+                            F_WriteIniFileValue(KekkaFile, TableFile, sCount, readLine)
                             ErrCnt += 1
                         End If
                     End If
                     F_DeleteFile(TempTableFile)
                     F_DeleteFile(CheckOutFile2)
-                    j = r.ReadLine
+                    readLine = r.ReadLine
                 End While
             Catch Ex As Exception
                 ErrCnt = -1
