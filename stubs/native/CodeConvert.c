@@ -6,8 +6,6 @@
 #include <string.h>
 #include "vbstring.h"
 
-static int exclusive;
-
 /* 0: unreadable, 1: ASCII (7-bit bytes only), 2: ANSI, 3: UTF-16 little-endian, 4: UTF-16
    big-endian. Under Mono the system's ANSI writer (Encoding.Default) puts UTF-8's mark before
    every file it writes, so here that mark can't tell a Unicode file from an ANSI one: a UTF-8 file
@@ -39,9 +37,10 @@ int GetEncodingType2(const char *fileName)
     return type;
 }
 
+/* Files here are opened without Windows' sharing modes, so the flag has nothing to choose. */
 void ShareExclusive(int flag)
 {
-    exclusive = flag;
+    (void)flag;
 }
 
 /* Decodes the text into code points; returns their number. */
